@@ -70,11 +70,10 @@ Partial Public Class Form1
             ' A failure inside a row is logged by the outer Catch and the loop goes on with the
             ' next row.
             For Each R As DataRow In _DataTable.Rows
-                _TrN_GIDNumer = R.Item("TrN_GIDNumer")
                 Try
 
                     Dim Kontrahent As New CDNHeal.Kontrahent
-                    Dim _dokument_n As String = "Dokument"
+                    Dim _dokument_n As String = R("Dokument") & ""
 
                     Form_Status_Dodaj_Opis("Generuję zapisy vat dla: " & R.Item("Akronim") & " Nr dokumentu: " & _dokument_n)
                     TSL_Status.Text = "Generuję zapisy vat dla: " & R.Item("Akronim") & vbCrLf & " Nr dokumentu: " & _dokument_n
@@ -90,9 +89,8 @@ Partial Public Class Form1
 
                         ' A new VAT header begins only when this row's Akronim or document name
                         ' differs from the previous row's. Otherwise the row becomes one more
-                        ' element of the header already open. _dokument_n holds the same literal
-                        ' on every row, so after the first row only a change of Akronim opens a
-                        ' new header. Rows of one header must therefore be adjacent.
+                        ' element of the header already open. Rows of one header must therefore
+                        ' be adjacent.
                         If _akronim <> R.Item("Akronim") Or _dokument_n <> _dokument Then
 
 
@@ -145,10 +143,6 @@ Partial Public Class Form1
 
                                     End Try
 
-                                    ' After each save attempt that passed the duplicate check, a
-                                    ' new session is created and the next header is built in it.
-                                    Sesja = Login.CreateSession()
-
                                 Else
 
 
@@ -170,6 +164,9 @@ Partial Public Class Form1
 
                                 End If
 
+                                ' After every outcome of the duplicate check, a new session is
+                                ' created and the next header is built in it.
+                                Sesja = Login.CreateSession()
                                 ' Cleared on every outcome of the save attempt above.
                                 nowy_zapis = False
                             End If
@@ -177,6 +174,7 @@ Partial Public Class Form1
 
                             _akronim = R.Item("Akronim")
                             _dokument = _dokument_n
+                            _TrN_GIDNumer = R.Item("TrN_GIDNumer")
 
 
                             nowy_zapis = True
@@ -278,13 +276,11 @@ Partial Public Class Form1
                             If __Sposob_rozliczenia.Trim.ToUpper <> "BRAK" Then
                                 Dim sposob As String = R.Item(__Sposob_rozliczenia).ToString.ToUpper & ""
 
-                                ' Each mapping entry's first element is replaced by its second, in
-                                ' list order, as a substring replacement on the whole upper-cased
-                                ' value. A short code can therefore also change part of a longer
-                                ' one. The result must equal one of the names below exactly,
-                                ' otherwise Export is left as it was.
+                                ' The first mapping entry whose code equals the upper-cased value
+                                ' gives its name. The result must equal one of the names below
+                                ' exactly, otherwise Export is left as it was.
                                 For Each s As Object In __Sposob_rozliczenia_Mapowanie
-                                    sposob = sposob.Replace(s(0).ToString.Trim.ToUpper, s(1).ToString.Trim.ToUpper)
+                                    If sposob = s(0).ToString.Trim.ToUpper Then sposob = s(1).ToString.Trim.ToUpper : Exit For
                                 Next
 
                                 ' Case labels are upper-cased the same way as sposob, so matching
@@ -545,7 +541,7 @@ Partial Public Class Form1
                                     Dim kategoria2 As CDNHeal.Kategoria = Sesja.CreateObject("CDN.Kategorie").Item("Kat_KodSzczegol='" & Replace(R(__Kategoria_POS2) & "", "'", "''") & "'")
                                     el.Kategoria2 = kategoria2
                                 Catch ex2 As Exception
-                                    Form_Status_Dodaj_Opis("#PBrak kategorii: " & R(__Kategoria_POS2) & vbCrLf & ex.Message)
+                                    Form_Status_Dodaj_Opis("#PBrak kategorii: " & R(__Kategoria_POS2) & vbCrLf & ex2.Message)
                                 End Try
 
                             End Try
@@ -622,7 +618,7 @@ Partial Public Class Form1
                             If __Rodzaj_zakupu.Trim.ToUpper <> "BRAK" Then
                                 ' Source codes 4, 5 and 6 become 6, 4 and 5. Codes 1, 2, 3 and 7
                                 ' keep their number.
-                                Select Case __Rodzaj_zakupu.ToString
+                                Select Case R(__Rodzaj_zakupu).ToString
                                     Case "1"
                                         el.RodzajZakupu = 1
                                     Case "2"

@@ -14,8 +14,8 @@ Module Module_KNT
     Public Application As CDNBase.Application = Nothing
     Public _DataTable As New DataTable
     ''' <summary>
-    ''' Evaluated once when the module is first used. Odczytaj_Parametry_Kolumn does not reload it,
-    ''' and does not reload __Sortowanie either.
+    ''' Evaluated when the module is first used and again by Odczytaj_Parametry_Kolumn, like
+    ''' __Sortowanie.
     ''' </summary>
     Public __dodawac_KNT_po_NIP As Boolean = IIf(JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Dodawac KNT po NIP - Tak, po Akronimie - Nie", False).ToString.Trim.ToUpper = "TAK", True, False) 'Tak - dodawanie KNT po NIP-ie, Nie-akronimie
     ''' <summary>
@@ -75,7 +75,9 @@ Module Module_KNT
     ''' </summary>
     Function Odczytaj_Parametry_Kolumn() As Boolean
         Odczytaj_Parametry_Kolumn = False
+        __dodawac_KNT_po_NIP = IIf(JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Dodawac KNT po NIP - Tak, po Akronimie - Nie", False).ToString.Trim.ToUpper = "TAK", True, False) 'Tak - dodawanie KNT po NIP-ie, Nie-akronimie
         __JPK_FA = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("JPK_FA <Tak/Nie>").ToString.Replace(".", "#")
+        __Sortowanie = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Sortowanie dokumentów <1 - KNT+DOK, 2 - DOK+KNT, 3 - D.OPER+DOK+KNT, 4 - D.OPER+KNT+DOK").ToString.Trim '<1 - KNT+DOK, 2 - DOK+KNT, 3 - D.OPER+DOK+KNT, 4 - D.OPER+KNT+DOK>
         __PLATNOSC_VAT_W_PLN = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("PLATNOSC_VAT_W_PLN").ToString.Replace(".", "#")
         __Waluta = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Waluta").ToString.Replace(".", "#") 'Zamienniki pól i wartości domyślne
         __Kategoria_P = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Kategoria_P").ToString.Replace(".", "#") 'Jw.
@@ -149,7 +151,7 @@ Module Module_KNT
                 ' A SprawdzNIP result of 0 counts as an invalid tax number. The number is dropped,
                 ' and the counterparty is created under its row acronym as a final one (Finalny =
                 ' 1).
-                If rKontrahent.NumerNIP.SprawdzNIP("", Nip) = 0 Then Nip = "" : JK_Bibliotekax_3_5.Module_Form_Status.Form_Status_Dodaj_Opis("#PBłędny NIP: " & Nip & " !" & "|" & "Akronimem kontrahenta będzie: " & pom_tab_TraNag_row.Item("Akronim"))
+                If rKontrahent.NumerNIP.SprawdzNIP("", Nip) = 0 Then JK_Bibliotekax_3_5.Module_Form_Status.Form_Status_Dodaj_Opis("#PBłędny NIP: " & Nip & " !" & "|" & "Akronimem kontrahenta będzie: " & pom_tab_TraNag_row.Item("Akronim")) : Nip = ""
                 If Nip <> "" Then
                     ' With a valid tax number the acronym becomes the tax number when the "Tak"
                     ' setting is on, otherwise the row's acronym.
