@@ -8,7 +8,9 @@ Imports Microsoft.Win32
     Private F As Form1
 
     <TestFixtureSetUp()> Public Sub Start()
-        Registry.CurrentUser.CreateSubKey("Software\JK").DeleteSubKeyTree(Application.ProductName, False)
+        ' With no entry assembly (the test runner's domain) the settings lie under the library's
+        ' product name; they are cleared so that the start is a first one.
+        Registry.CurrentUser.CreateSubKey("Software\JK").DeleteSubKeyTree(GetType(Form_Pusta).Assembly.GetName().Name, False)
         F = JK_XL2OPT_VAT.My.MyProject.Forms.Form1
         F.Show()
     End Sub
