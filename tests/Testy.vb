@@ -49,6 +49,28 @@ Imports Microsoft.Win32
         Return _Teksty
     End Function
 
+    ''' <summary>
+    ''' When the options open, sets the given parameters in their list and saves them.
+    ''' </summary>
+    Private Sub Ustaw_W_Opcjach(ByVal _Wartosci As Dictionary(Of String, String))
+        Dim _Zegar As New Timer With {.Interval = 100, .Enabled = True}
+        AddHandler _Zegar.Tick, Sub()
+                                    Dim _Opcje As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) TypeOf o Is Form_Opcje)
+                                    If _Opcje Is Nothing Then Return
+                                    _Zegar.Stop()
+                                    For Each _Wiersz As DataGridViewRow In CType(_Opcje.Controls("DGV"), DataGridView).Rows
+                                        If _Wartosci.ContainsKey(_Wiersz.Cells(0).Value) Then _Wiersz.Cells(1).Value = _Wartosci(_Wiersz.Cells(0).Value)
+                                    Next
+                                    CType(_Opcje.Controls("Button_Zapisz"), Button).PerformClick()
+                                End Sub
+    End Sub
+
+    Private Sub Okres(ByVal _Od As Date, ByVal _Do As Date)
+        F.RB_Data.Checked = True
+        F.DTP_Od.Value = _Od
+        F.DTP_Do.Value = _Do
+    End Sub
+
     Private Function Wczytaj() As List(Of String)
         Return Komunikaty(Sub() F.Button_WczytajArkusz.PerformClick())
     End Function
@@ -81,21 +103,17 @@ Imports Microsoft.Win32
         Assert.AreEqual("600", Rejestr_Odczytaj("Serwer_SQL_CommandTimeout"))
     End Sub
 
+    <Test()> Public Sub Nieudane_Polaczenie_Otwiera_Opcje_Do_Poprawy()
+        Rejestr_Zapisz("Serwer_Baza", "CDN_Brak", False)
+        Ustaw_W_Opcjach(New Dictionary(Of String, String) From {{"Serwer_Baza", "CDN_Firma"}})
+        StringAssert.Contains("Połączenie z serwerem SQL NIE powiodło się.", Komunikaty(Sub() Ustal_Connection(F, True)).Single)
+        Assert.AreEqual(True, F.Tag)
+        Assert.AreEqual(1, Tabela_Select("*", "cdn.Waluty", "WNa_Symbol = 'PLN'", "", False, 0).Rows.Count)
+    End Sub
+
     <Test()> Public Sub Opcje_Zapisuja_Parametry_A_Wczytanie_Bierze_Nowe_Sortowanie()
-        Komunikaty(Sub()
-                       Dim _Zegar As New Timer With {.Interval = 100, .Enabled = True}
-                       AddHandler _Zegar.Tick, Sub()
-                                                   Dim _Opcje As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) TypeOf o Is Form_Opcje)
-                                                   If _Opcje Is Nothing Then Return
-                                                   _Zegar.Stop()
-                                                   For Each _Wiersz As DataGridViewRow In CType(_Opcje.Controls("DGV"), DataGridView).Rows
-                                                       If _Wiersz.Cells(0).Value = "Nakladka_Haslo" Then _Wiersz.Cells(1).Value = "tajne"
-                                                       If _Wiersz.Cells(0).Value.ToString.StartsWith("Sortowanie") Then _Wiersz.Cells(1).Value = "1"
-                                                   Next
-                                                   CType(_Opcje.Controls("Button_Zapisz"), Button).PerformClick()
-                                               End Sub
-                       F._Form_Opcje.PerformClick()
-                   End Sub)
+        Ustaw_W_Opcjach(New Dictionary(Of String, String) From {{"Nakladka_Haslo", "tajne"}, {"Sortowanie dokumentów <1 - KNT+DOK, 2 - DOK+KNT, 3 - D.OPER+DOK+KNT, 4 - D.OPER+KNT+DOK", "1"}})
+        F._Form_Opcje.PerformClick()
         Assert.AreEqual("1", Rejestr_Odczytaj("Sortowanie dokumentów <1 - KNT+DOK, 2 - DOK+KNT, 3 - D.OPER+DOK+KNT, 4 - D.OPER+KNT+DOK"))
         Assert.AreNotEqual("tajne", Rejestr_Odczytaj("Nakladka_Haslo"))
         Assert.AreEqual("tajne", JK_Kr(Rejestr_Odczytaj("Nakladka_Haslo"), False, ""))
@@ -117,9 +135,7 @@ Imports Microsoft.Win32
         Wczytaj()
         Assert.AreEqual("FS-2/2024", Dokumenty())
 
-        F.RB_Data.Checked = True
-        F.DTP_Od.Value = #1/10/2024#
-        F.DTP_Do.Value = #1/20/2024#
+        Okres(#1/10/2024#, #1/20/2024#)
         Wczytaj()
         Assert.AreEqual("FS-1/2024,FS-3/2024,FS-4/2024", Dokumenty())
     End Sub
@@ -190,18 +206,14 @@ Imports Microsoft.Win32
     End Sub
 
     <Test()> Public Sub Import_Zglasza_Bledny_NIP_Z_Numerem()
-        F.RB_Data.Checked = True
-        F.DTP_Od.Value = #1/25/2024#
-        F.DTP_Do.Value = #1/25/2024#
+        Okres(#1/25/2024#, #1/25/2024#)
         Wczytaj()
         Importuj()
         StringAssert.Contains("Błędny NIP: 9512345670 !", CType(Application.OpenForms.Cast(Of Form).First(Function(o) TypeOf o Is Form_Status), Form_Status).RTB.Text)
     End Sub
 
     <Test()> Public Sub Import_Pomija_Duplikat_I_Zapisuje_Nastepny_Dokument()
-        F.RB_Data.Checked = True
-        F.DTP_Od.Value = #1/10/2024#
-        F.DTP_Do.Value = #1/10/2024#
+        Okres(#1/10/2024#, #1/10/2024#)
         Wczytaj()
         Importuj()
         Tabela_WykonajPolecenie("delete from JK_XL2OPT_VAT", False, 0)
