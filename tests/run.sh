@@ -8,7 +8,7 @@ dane=$(mktemp -d)
 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --dane "$dane" > "$dane/serwer.log" 2>&1 &
 serwer=$!
 trap 'kill $serwer; rm -rf "$dane"' EXIT
-for i in $(seq 50); do (echo > /dev/tcp/127.0.0.1/1433) 2>/dev/null && break; sleep 0.2; done
+for i in $(seq 150); do (echo > /dev/tcp/127.0.0.1/1433) 2>/dev/null && break; sleep 0.2; done
 cd tests/bin/Debug/net48
 status=0
 MONO_IOMAP=all xvfb-run -a nunit-console -nologo Testy.dll || status=$?
