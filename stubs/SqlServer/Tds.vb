@@ -32,10 +32,6 @@ Class Polaczenie
                         Wyslij(TSql.Wykonaj(baza, Encoding.Unicode.GetString(dane, poczatek, dane.Length - poczatek), New Dictionary(Of String, Object), False))
                     Case 3
                         Rpc(dane)
-                    Case 6 ' attention
-                        Dim w As New Wyjscie
-                        w.Zakoncz(&HFD, &H20, 0, 0)
-                        Wyslij(w.Bajty)
                 End Select
             Loop
         Catch ex As Exception
@@ -138,41 +134,24 @@ Class Polaczenie
     End Sub
 
     ''' <summary>
-    ''' A parameter's TYPE_INFO and value: n(var)char, intn, fltn, bitn and datetimen.
+    ''' A parameter's TYPE_INFO and value: nvarchar, intn, fltn and datetimen.
     ''' </summary>
     Private Shared Function CzytajWartosc(d As Byte(), ByRef p As Integer) As Object
         Dim typ As Byte = d(p)
-        p += 1
-        If typ = &HE7 OrElse typ = &HEF OrElse typ = &HA7 OrElse typ = &HAF Then
-            Dim bajty As New MemoryStream
-            If BitConverter.ToUInt16(d, p) = &HFFFF Then ' PLP
-                p += 7
-                If BitConverter.ToUInt64(d, p) = ULong.MaxValue Then p += 8 : Return DBNull.Value
-                p += 8
-                Dim kawalek As Integer
-                Do
-                    kawalek = BitConverter.ToInt32(d, p)
-                    bajty.Write(d, p + 4, kawalek)
-                    p += 4 + kawalek
-                Loop Until kawalek = 0
-            Else
-                p += 7
-                Dim dl As Integer = BitConverter.ToUInt16(d, p)
-                p += 2
-                If dl = &HFFFF Then Return DBNull.Value
-                bajty.Write(d, p, dl)
-                p += dl
-            End If
-            Return If(typ = &HE7 OrElse typ = &HEF, Encoding.Unicode, Encoding.Latin1).GetString(bajty.ToArray())
+        If typ = &HE7 Then
+            Dim dl As Integer = BitConverter.ToUInt16(d, p + 8)
+            p += 10
+            If dl = &HFFFF Then Return DBNull.Value
+            p += dl
+            Return Encoding.Unicode.GetString(d, p - dl, dl)
         End If
-        Dim ile As Integer = d(p + 1)
-        p += 2
+        Dim ile As Integer = d(p + 2)
+        p += 3
         Dim w As Object = DBNull.Value
         If ile > 0 Then
             Select Case typ
                 Case &H26 : w = If(ile = 4, CLng(BitConverter.ToInt32(d, p)), BitConverter.ToInt64(d, p))
-                Case &H6D : w = If(ile = 4, CDbl(BitConverter.ToSingle(d, p)), BitConverter.ToDouble(d, p))
-                Case &H68 : w = CLng(d(p))
+                Case &H6D : w = BitConverter.ToDouble(d, p)
                 Case &H6F : w = TSql.Data(New Date(1900, 1, 1).AddDays(BitConverter.ToInt32(d, p)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(d, p + 4) * 10 / 3)))
                 Case Else : Throw New NotSupportedException("Typ parametru " & typ)
             End Select
@@ -265,7 +244,7 @@ Class Wyjscie
             ElseIf wartosci.Count > 0 AndAlso wartosci.All(Function(v) TypeOf v Is String AndAlso TSql.JestData(v)) Then
                 typy(k) = &H6F : rozmiary(k) = 8
             Else
-                typy(k) = &HE7 : rozmiary(k) = If(wartosci.Any(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture).Length > 4000), &HFFFF, 8000)
+                typy(k) = &HE7 : rozmiary(k) = 8000
             End If
             Write(0)
             Write(CUShort(1))
@@ -280,7 +259,7 @@ Class Wyjscie
                 If TypeOf v Is DBNull And typy(k) <> &HE7 Then
                     Write(CByte(0))
                 ElseIf TypeOf v Is DBNull Then
-                    If rozmiary(k) = &HFFFF Then Write(ULong.MaxValue) Else Write(UShort.MaxValue)
+                    Write(UShort.MaxValue)
                 ElseIf typy(k) = &H26 Then
                     Write(CByte(rozmiary(k)))
                     If rozmiary(k) = 4 Then Write(CInt(v)) Else Write(CLng(v))
@@ -291,14 +270,8 @@ Class Wyjscie
                     Write(CByte(8)) : Write(CInt((d.Date - New Date(1900, 1, 1)).TotalDays)) : Write(CUInt(Math.Round(d.TimeOfDay.TotalMilliseconds * 3 / 10)))
                 Else
                     Dim b As Byte() = Encoding.Unicode.GetBytes(Convert.ToString(v, Globalization.CultureInfo.InvariantCulture))
-                    If rozmiary(k) <> &HFFFF Then
-                        Write(CUShort(b.Length))
-                    Else
-                        Write(CULng(b.Length))
-                        If b.Length > 0 Then Write(b.Length)
-                    End If
+                    Write(CUShort(b.Length))
                     Write(b)
-                    If rozmiary(k) = &HFFFF Then Write(0)
                 End If
             Next
         Next
