@@ -360,7 +360,7 @@ Partial Public Class Form1
 
                                             If __Data_wystawienia.Trim.ToUpper <> "BRAK" Then
                                                 If R(__Data_wystawienia) & "" <> "" Then
-                                                    dataWystawienia = R(__Data_wystawienia) & ""
+                                                    dataWystawienia = DateAdd(DateInterval.Day, R(__Data_wystawienia), CDate("1800-12-28"))
                                                 End If
                                             End If
 
@@ -368,28 +368,28 @@ Partial Public Class Form1
                                             If R.Item("TrN_VatTyp") = 2 Then
                                                 If __Data_sprzedazy.Trim.ToUpper <> "BRAK" Then
                                                     If R(__Data_sprzedazy) & "" <> "" Then
-                                                        dataSprzedazy = R(__Data_sprzedazy) & ""
+                                                        dataSprzedazy = DateAdd(DateInterval.Day, R(__Data_sprzedazy), CDate("1800-12-28"))
                                                     End If
                                                 End If
                                             Else
                                                 If __Data_zakupu.Trim.ToUpper <> "BRAK" Then
                                                     If R(__Data_zakupu) & "" <> "" Then
-                                                        dataSprzedazy = R(__Data_zakupu) & ""
+                                                        dataSprzedazy = DateAdd(DateInterval.Day, R(__Data_zakupu), CDate("1800-12-28"))
                                                     End If
                                                 End If
                                             End If
 
                                             If __Data_wplywu.Trim.ToUpper <> "BRAK" Then
                                                 If R(__Data_wplywu) & "" <> "" Then
-                                                    dataWpływu = R(__Data_wplywu) & ""
+                                                    dataWpływu = DateAdd(DateInterval.Day, R(__Data_wplywu), CDate("1800-12-28"))
                                                 End If
                                             End If
 
                                             ' The rate date is the earliest of the issue, sale or
                                             ' purchase, and receipt dates. For example, issue day
                                             ' 10, purchase day 8 and receipt missing give day 8.
-                                            ' Unlike the fields set earlier, these columns are
-                                            ' read as dates, not as day counts.
+                                            ' Like the fields set earlier, these columns are
+                                            ' read as day counts from 1800-12-28.
                                             vat.DataKur = JK_MIN(dataWystawienia, JK_MIN(dataSprzedazy, dataWpływu))
                                         End If
 

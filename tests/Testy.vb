@@ -26,6 +26,7 @@ Imports Microsoft.Win32
         F.RadioButton_Po_NIPie.Checked = True
         F.CheckBox_Zakladac_KNT.Checked = True
         F.CheckBox2.Checked = False
+        F.CheckBox_Kurs_Reczny.Checked = False
     End Sub
 
     ''' <summary>
@@ -183,6 +184,17 @@ Imports Microsoft.Win32
         Assert.AreEqual(3, _DT.Rows(3)("VaN_Export"))
         Assert.AreEqual(New Object() {"", 1}, {_DT.Rows(4)("Knt_Nip"), _DT.Rows(4)("Knt_Finalny")})
         Assert.IsNull(Module_KNT.Application)
+    End Sub
+
+    <Test()> Public Sub Import_Z_Kursem_Recznym_Bierze_Najwczesniejsza_Date()
+        Rejestr_Zapisz("Data_wystawienia", "TrN_Termin", False)
+        Rejestr_Zapisz("Data_wpływu", "TrN_Data3", False)
+        F.CheckBox_Kurs_Reczny.Checked = True
+        Okres(#1/15/2024#, #1/15/2024#)
+        Wczytaj()
+        Importuj()
+        Dim _FS3 As DataRow = Tabela_Select("VaN_Dokument, VaN_TypKursuWaluty, VaN_KursL, VaN_DataKur", "cdn.VatNag join cdn.VatTab on VaT_VaNID = VaN_VaNID", "", "", False, 0).Rows.Cast(Of DataRow).Single
+        Assert.AreEqual(New Object() {"FS-3/2024", Tabela_Select("WKu_WKuID", "cdn.WalKursy", "WKu_Symbol = '<-->'", "", False, 0).Rows(0)(0), 4.3, #1/15/2024#}, _FS3.ItemArray)
     End Sub
 
     <Test()> Public Sub Import_Zakupu_Zaklada_Kontrahenta_Po_NIP()
