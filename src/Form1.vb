@@ -41,7 +41,7 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Turns the loaded rows into VAT registers in Optima. Needs the login made by
-    ''' LogowanieAutomatyczne and logs out after the loop. Does nothing when no rows are loaded.
+    ''' LogowanieAutomatyczne and logs out at the end, also when no rows are loaded.
     ''' </summary>
     Public Sub Dodaj_Vat()
 
@@ -729,10 +729,9 @@ Partial Public Class Form1
             End If
             '----------------------------------
 
-            Wylogowanie()
-
             My.Application.DoEvents()
         End If
+        Wylogowanie()
         TSL_Status.Visible = True
         TSL_Status.Text = ""
 
@@ -762,7 +761,7 @@ Partial Public Class Form1
             Environment.CurrentDirectory = JK_Rejestry.Rejestr_Odczytaj_Sciezka_Optima()
             My.Computer.FileSystem.CurrentDirectory = JK_Rejestry.Rejestr_Odczytaj_Sciezka_Optima()
 
-            ' Held until Wylogowanie calls UnlockApp.
+            ' Held until Wylogowanie calls UnlockApp, or released below when the licence is refused.
             Application.LockApp(513, 5000)
 
             Login = Application.Login(_OPIEK, _Optima_Haslo, _Optima_Baza)
@@ -771,6 +770,7 @@ Partial Public Class Form1
             ' returned.
             If Application.HASPErrorDesc.Trim <> "" Then
                 Form_Status_Dodaj_Opis("#C" + Application.HASPErrorDesc.Trim)
+                Application.UnlockApp()
             Else
                 wynik = True
                 Form_Status_Dodaj_Opis("Logowanie do Optimy poprawne.")
@@ -919,6 +919,7 @@ Partial Public Class Form1
         Dim _SQL As String = ""
 
         _SQL = _StrumienSQL.ReadToEnd()
+        _StrumienSQL.Close()
 
         Dim cmd_Tabele As String
 
@@ -940,6 +941,7 @@ Partial Public Class Form1
         If DT_Tabela.Rows.Count = 0 Then
             _StrumienSQL = New IO.StreamReader(JK_LastChar(My.Application.Info.DirectoryPath, "\") + "sql2.txt")
             _SQL = _StrumienSQL.ReadToEnd()
+            _StrumienSQL.Close()
             Tabela_WykonajPolecenieXL(_SQL, False)
         End If
 

@@ -233,8 +233,9 @@ Module Module_KNT
                         rKontrahent = Dodaj_KNT(pom_tab_TraNag_row)
                     End If
                 Catch ex1 As Exception
-                    ' Also reached when the Dodaj_KNT call in the Try above throws, so Dodaj_KNT
-                    ' then runs a second time for the same row.
+                    ' A failure of the Dodaj_KNT call in the Try above is passed on, so Dodaj_KNT
+                    ' does not run a second time for the same row.
+                    If pom_tab_TraNag_row.Item("Nip") = "" Then Throw
                     JK_Bibliotekax_3_5.Module_Form_Status.Form_Status_Dodaj_Opis("#PNie znalazłem kontrahenta po NIP-ie ani po akronimie, zakładam nowego kontrahenta...")
                     rKontrahent = Dodaj_KNT(pom_tab_TraNag_row)
                 End Try
