@@ -72,7 +72,7 @@ Partial Public Class Form1
             For Each R As DataRow In _DataTable.Rows
                 Try
 
-                    Dim Kontrahent As New CDNHeal.Kontrahent
+                    Dim Kontrahent As CDNHeal.Kontrahent
                     Dim _dokument_n As String = R("Dokument") & ""
 
                     Form_Status_Dodaj_Opis("Generuję zapisy vat dla: " & R.Item("Akronim") & " Nr dokumentu: " & _dokument_n)

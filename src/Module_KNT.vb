@@ -137,9 +137,8 @@ Module Module_KNT
     ''' on any exception while creating, the undefined counterparty is returned instead.
     ''' </summary>
     Function Dodaj_KNT(ByVal pom_tab_TraNag_row As DataRow) As CDNHeal.Kontrahent
-        Dim rKontrahent As CDNHeal.Kontrahent = New CDNHeal.KontrahentClass
+        Dim rKontrahent As CDNHeal.Kontrahent = Nothing
         Dim Nip As String
-        rKontrahent = Nothing
         Nip = pom_tab_TraNag_row.Item("Nip")
         If Form1.CheckBox_Zakladac_KNT.Checked = True Then
             Try
@@ -216,8 +215,7 @@ Module Module_KNT
     ''' </summary>
     Function Oddaj_KNT(ByVal pom_tab_TraNag_row As DataRow) As CDNHeal.Kontrahent
         Oddaj_KNT = Nothing
-        Dim rKontrahent As CDNHeal.Kontrahent = New CDNHeal.KontrahentClass
-        rKontrahent = Nothing
+        Dim rKontrahent As CDNHeal.Kontrahent = Nothing
         If Form1.RadioButton_Po_Akronimie.Checked = True Then
             Try
                 ' Lookups use the main session Sesja, while created or fallback records come from

@@ -77,7 +77,7 @@ Namespace CDNBase
         Friend Sesja As AdoSession
         Friend ProgId As String
         Private Shared Tabele As New Dictionary(Of String, Object()) From {
-            {"CDN.Kontrahenci", {"cdn.Kontrahenci", GetType(CDNHeal.KontrahentClass)}},
+            {"CDN.Kontrahenci", {"cdn.Kontrahenci", GetType(CDNHeal.Kontrahent)}},
             {"CDN.RejestryVat", {"cdn.VatNag", GetType(CDNRVAT.VATClass)}},
             {"CDN.FormyPlatnosci", {"cdn.FormyPlatnosci", GetType(Rekord)}},
             {"CDN.Waluty", {"cdn.Waluty", GetType(CDNHeal.Waluta)}},

@@ -30,10 +30,6 @@ Namespace CDNHeal
         End Sub
     End Class
 
-    Public Class KontrahentClass
-        Inherits Kontrahent
-    End Class
-
     Public Class Adres
         Public Property Ulica As String = ""
         Public Property KodPocztowyZKreska As String = ""
