@@ -801,7 +801,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button_Zapisz_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_Zapisz.Click
-        Zapisz_XLS()
+        Zapisz_Do_Optimy()
     End Sub
 
     ''' <summary>
@@ -947,7 +947,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Zapisz_XLS()
+    Private Sub Zapisz_Do_Optimy()
 
 
         ' The import runs only after a successful login. The button stays disabled afterwards, so
@@ -1002,13 +1002,13 @@ Partial Public Class Form1
                 TrN_GIDTyp = JK_Rejestry.Rejestr_Odczytaj("Warunek dla TrN_GIDTyp", False).ToString.Trim
                 ' An empty type list stops here with a configuration error.
                 If TrN_GIDTyp.Trim <> "" Then
-                    Dim d() As String
+                    Dim konta() As String
                     Dim warunekK As String = ""
                     Dim warunekIN As String = ""
 
-                    d = JK_Rejestry.Rejestr_Odczytaj("Warunek dla Kont", False).ToString.Trim.Split(",")
+                    konta = JK_Rejestry.Rejestr_Odczytaj("Warunek dla Kont", False).ToString.Trim.Split(",")
                     warunekK = ""
-                    For Each kon As String In d
+                    For Each kon As String In konta
                         ' For example, 700,701 gives "or konto like '700%' or konto like '701%' ".
                         ' Mid from 3 then drops the leading or.
                         warunekK += "or konto like '" + kon + "%' "

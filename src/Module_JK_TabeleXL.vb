@@ -22,7 +22,7 @@ Public Module Module_JK_TabeleXL
     Private _Serwer_SQL_CommandTimeoutXL As String = "600"
 
     ''' <summary>
-    ''' Read ztabeli
+    ''' Odczyt z tabeli
     ''' </summary>
     Public Function Tabela_SelectXL(ByVal _select As String, ByVal _from As String, ByVal _filtr As String, ByVal _sortuj As String, ByVal _Czy_Konfiguracja As Boolean) As DataTable
         Tabela_SelectXL = Nothing

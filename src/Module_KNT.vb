@@ -63,8 +63,8 @@ Module Module_KNT
     ''' Kept without the dot replacement; it is parsed into __Sposob_rozliczenia_Mapowanie by
     ''' Odczytaj_Parametry_Kolumn.
     ''' </summary>
-    Public __Sposob_rozliczenia_Mapowanie0 As String = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie").ToString() 'ALPHA
-    Public __Sposob_rozliczenia_Mapowanie1() As String
+    Public __Sposob_rozliczenia_Mapowanie_Tekst As String = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie").ToString() 'ALPHA
+    Public __Sposob_rozliczenia_Mapowanie_Wpisy() As String
     Public __Sposob_rozliczenia_Mapowanie As New ArrayList                                                                               'ALPHA
     Public __SprawdzDuplikatVATEx As String = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Sprawdz_Duplikat_VAT").ToString.Replace(".", "#") '1 lub puste
     Public __KursL As String = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("KursL").ToString.Replace(".", "#")       '1.1, 1.0, 1.0000
@@ -109,15 +109,15 @@ Module Module_KNT
         __Kategoria_POS2 = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Kategoria_POS2").ToString.Replace(".", "#")      'ALPHA
         __Forma_Platnosci = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Forma_Platnosci").ToString.Replace(".", "#") 'ALPHA  
         __Sposob_rozliczenia = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Sposob_rozliczenia").ToString.Replace(".", "#") 'ALPHA
-        __Sposob_rozliczenia_Mapowanie0 = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie").ToString() 'ALPHA
+        __Sposob_rozliczenia_Mapowanie_Tekst = JK_Bibliotekax_3_5.JK_Rejestry.Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie").ToString() 'ALPHA
         ' A new list on every reload, so entries from earlier calls do not accumulate.
         __Sposob_rozliczenia_Mapowanie = New ArrayList                                                                               'ALPHA
         Try
             ' Entries are split on ';' and each entry on '#'. For example "A#B;C#D" gives two
             ' arrays, {"A","B"} and {"C","D"}. An empty setting gives one entry holding a single
             ' empty string.
-            __Sposob_rozliczenia_Mapowanie1 = __Sposob_rozliczenia_Mapowanie0.Split(";"c)
-            For Each i As String In __Sposob_rozliczenia_Mapowanie1
+            __Sposob_rozliczenia_Mapowanie_Wpisy = __Sposob_rozliczenia_Mapowanie_Tekst.Split(";"c)
+            For Each i As String In __Sposob_rozliczenia_Mapowanie_Wpisy
                 __Sposob_rozliczenia_Mapowanie.Add(i.Split("#"c))
             Next
         Catch ex As Exception
