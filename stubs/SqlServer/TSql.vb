@@ -22,7 +22,7 @@ Module TSql
             baza.Open()
             baza.CreateFunction("getdate", Function() Data(Now))
             Using polecenie As SqliteCommand = baza.CreateCommand()
-                polecenie.CommandText = "CREATE TEMP VIEW sysobjects AS SELECT name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' END AS type FROM main.sqlite_master"
+                polecenie.CommandText = "CREATE TEMP VIEW IF NOT EXISTS sysobjects AS SELECT name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' END AS type FROM main.sqlite_master"
                 polecenie.ExecuteNonQuery()
             End Using
             Try
